@@ -196,8 +196,10 @@ Public Class Form1Tests
             Dim pForm As Form1 = OpenAdvanced(env)
             Assert.False(TestEnv.Ctl(Of LinkLabel)(pForm, "lnkStartLasConv").Visible)
             Dim sLoaded As String = ""
+            Dim pDialog As Form = Nothing
             TestEnv.Dialogs(Sub() TestEnv.Click(pForm, "lnkSettings_LinkClicked"),
                             Sub(pOptions)
+                                pDialog = pOptions
                                 sLoaded = TestEnv.Ctl(Of CheckBox)(pOptions, "chklasRGB").Checked & "|" & TestEnv.Ctl(Of CheckBox)(pOptions, "chkLASsync").Checked & "|" & TestEnv.Ctl(Of TextBox)(pOptions, "proxyAddress").Text
                                 TestEnv.Ctl(Of CheckBox)(pOptions, "chkLASsync").Checked = True
                                 TestEnv.Ctl(Of Button)(pOptions, "btnSave").PerformClick()
@@ -205,6 +207,8 @@ Public Class Form1Tests
             Assert.Equal("True|False|http://127.0.0.1:9", sLoaded)
             Assert.Equal("1", GetConfigSetting("DOLAS"))
             Assert.True(TestEnv.Ctl(Of LinkLabel)(pForm, "lnkStartLasConv").Visible)
+            ' Left to the finalizer, the dialog would end the program under Mono.
+            Assert.True(pDialog.IsDisposed)
             pForm.Close()
         End Using
     End Sub

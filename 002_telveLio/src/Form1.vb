@@ -988,6 +988,7 @@ Public Class Form1
     Private Sub Label1_DoubleClick(sender As Object, e As EventArgs) Handles Label1.DoubleClick
         Dim utils As New frmUtils
         utils.ShowDialog()
+        utils.Dispose()
     End Sub
 
     Private Sub lnkWMSUpload_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkWMSUpload.LinkClicked
@@ -1013,6 +1014,7 @@ Public Class Form1
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
+        pO.Dispose()
 
     End Sub
 

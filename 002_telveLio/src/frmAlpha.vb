@@ -703,6 +703,7 @@ Public Class frmAlpha
 
         Dim fs As New frmOptions
         fs.ShowDialog()
+        fs.Dispose()
         ' This reload replaces any unsaved folder or company edits with the stored values, because
         ' those fields are saved only when the form closes.
         LoadConfigs()
