@@ -57,6 +57,35 @@ Public Class AlphaTests
             Assert.True(Archived(env, sRef), sRef)
             Assert.True(Archived(env, env.Local("Job\panorama\Run01\Run01.CSV")), "csv")
             Assert.True(Archived(env, env.Local("Job\panorama\Run01\Run01-MX.JFL")), "jfl")
+            ' No Lasers folder, and the portal behind a proxy that asks for its user's password.
+            Dim sRef2 As String = env.MakeFile("Job2\panorama\Run02\reference.csv", "File,Time,Easting,Northing,Height,PanoBatch" & vbLf & "0001.JPG,1216210000.5,1005,2003,45.3,Run_A_0012")
+            Dim pPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            pPort.Start()
+            Dim sProxy As String = "http://127.0.0.1:" & CType(pPort.LocalEndpoint, Net.IPEndPoint).Port & "/"
+            pPort.Stop()
+            Dim pProxy As New Net.HttpListener
+            pProxy.Prefixes.Add(sProxy.Replace("127.0.0.1", "+"))
+            pProxy.Start()
+            Task.Run(Sub()
+                         Do
+                             Dim pContext As Net.HttpListenerContext = pProxy.GetContext()
+                             If pContext.Request.Headers("Proxy-Authorization") = "Basic " & Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("surveyor:pw1")) Then
+                                 Dim abReply() As Byte = Text.Encoding.ASCII.GetBytes("{""success"":""true""}")
+                                 pContext.Response.OutputStream.Write(abReply, 0, abReply.Length)
+                             Else
+                                 pContext.Response.StatusCode = 407
+                                 pContext.Response.AddHeader("Proxy-Authenticate", "Basic realm=""proxy""")
+                             End If
+                             pContext.Response.Close()
+                         Loop
+                     End Sub)
+            SetConfigSetting("serverurl", "http://portal.test")
+            SetConfigSetting("proxyaddress", sProxy)
+            SetConfigSetting("proxyusername", "surveyor")
+            SetConfigSetting("proxypassword", "pw1")
+            Assert.Equal("UPLOADTXT Complete", NextTask(pForm))
+            pProxy.Close()
+            Assert.True(Archived(env, sRef2), sRef2)
             pForm.Close()
         End Using
     End Sub
@@ -66,12 +95,17 @@ Public Class AlphaTests
         Using env As New TestEnv
             Dim sJPG As String = env.MakeJPG("Job\panorama\Run01\0001.JPG", 2400, 1800)
             Assert.True(GetFileLength(sJPG) > 2000000)
+            ' One that can't be read as an image goes up as it is.
+            Dim sBroken As String = env.MakeFile("Job\panorama\Run01\0002.JPG", New String("x"c, 2100000))
             Dim pForm As frmAlpha = OpenAlpha("DOPANO")
+            Assert.Equal("UPLOADJPG Complete", NextTask(pForm))
             Assert.Equal("UPLOADJPG Complete", NextTask(pForm))
             Using pStored As New Bitmap(env.Stored(env.sCompany & "-mx\Run01\0001.JPG"))
                 Assert.Equal(1200, pStored.Width)
             End Using
             Assert.True(Archived(env, sJPG))
+            Assert.Equal(2100000, GetFileLength(env.Stored(env.sCompany & "-mx\Run01\0002.JPG")))
+            Assert.True(Archived(env, sBroken))
             pForm.Close()
         End Using
     End Sub
@@ -106,11 +140,18 @@ Public Class AlphaTests
     <Fact>
     Public Sub UploadZipSendsThePartAndDeletesIt()
         Using env As New TestEnv
-            Dim sZip As String = env.MakeFile("Job\Potree\c~000.zip", "zip")
+            Dim sZip As String = env.MakeFile("Job\Survey 2026 December\Potree\c~000.zip", "zip")
+            SetConfigSetting("mxsynxroot", env.sParent & "\Job\Survey 2026 December")
+            ' A local Potree folder with a shorter path than the survey folder.
+            Dim sLocalZip As String = env.MakeFile("L\Potree\d~000.zip", "zip2")
+            SetConfigSetting("LOCALPOTREEFOLDER", env.sParent & "\L")
             Dim pForm As frmAlpha = OpenAlpha("DOLAS")
             Assert.Equal("UPLOADZIP Complete", NextTask(pForm))
             Assert.Equal("zip", IO.File.ReadAllText(env.Stored(env.sCompany & "-pc\c~000.zip")))
             Assert.False(IO.File.Exists(sZip))
+            Assert.Equal("UPLOADZIP Complete", NextTask(pForm))
+            Assert.Equal("zip2", IO.File.ReadAllText(env.Stored(env.sCompany & "-pc\d~000.zip")))
+            Assert.False(IO.File.Exists(sLocalZip))
             pForm.Close()
         End Using
     End Sub

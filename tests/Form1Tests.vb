@@ -58,8 +58,10 @@ Public Class Form1Tests
                          "{""_GEOM"":""LINESTRING (1000 2000 0, 1100 2000 0)"",""WARD"":""W1"",""ROAD_NAME"":""A Road"",""USRN"":""1"",""CLOUDID"":""cloudA""}")
             Dim sJPG As String = env.MakeJPG(sRun & "0001.JPG", 1600, 1200)
             Assert.True(GetFileLength(sJPG) > 1000000)
+            ' One that can't be read as an image goes up as it is.
+            Dim sBroken As String = env.MakeFile(sRun & "0002.JPG", New String("x"c, 1100000))
             Dim pForm As Form1 = OpenAdvanced(env)
-            Assert.Equal("2 images", TestEnv.Ctl(Of Label)(pForm, "lblCount").Text)
+            Assert.Equal("3 images", TestEnv.Ctl(Of Label)(pForm, "lblCount").Text)
             TestEnv.Click(pForm, "lnkStart_LinkClicked")
             Dim asJFL() As String = IO.File.ReadAllLines(env.Local(sRun & "Run01.JFL"))
             Assert.Equal("A Road", ExtractJSONfield("MXRoadName", asJFL(0)))
@@ -70,6 +72,8 @@ Public Class Form1Tests
                 Assert.Equal(800, pStored.Width)
             End Using
             Assert.False(IO.File.Exists(sJPG))
+            Assert.Equal(1100000, GetFileLength(env.Stored(env.sCompany & "-mx\Run01\0002.JPG")))
+            Assert.False(IO.File.Exists(sBroken))
             pForm.Close()
         End Using
     End Sub
@@ -79,12 +83,15 @@ Public Class Form1Tests
         Using env As New TestEnv
             SetConfigSetting("ELEVLAS", "1")
             Dim sLAS As String = env.MakeFile(env.sCompany & "\LAS PointClouds\road1_ts.las", "LASF cloud")
+            ' The converter fails on a file that is not a cloud, which is then kept.
+            Dim sNoCloud As String = env.MakeFile(env.sCompany & "\LAS PointClouds\road2.las", "text")
             SetConfigSetting("DOLAS", "1")
             Dim pForm As Form1 = OpenAdvanced(env)
-            Assert.Equal("1 raw clouds", TestEnv.Ctl(Of Label)(pForm, "lblLAScount").Text)
+            Assert.Equal("2 raw clouds", TestEnv.Ctl(Of Label)(pForm, "lblLAScount").Text)
             TestEnv.Click(pForm, "lnkStartLasConv_LinkClicked")
             Dim sZip As String = env.Local(env.sCompany & "\Potree\road1~000.ZIP")
             Assert.False(IO.File.Exists(sLAS))
+            Assert.True(IO.File.Exists(sNoCloud))
             Assert.False(IO.Directory.Exists(env.Local(env.sCompany & "\Potree\road1")))
             Using pZip As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(sZip)
                 Dim sHTML As New IO.MemoryStream

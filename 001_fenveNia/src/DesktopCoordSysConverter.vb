@@ -61,7 +61,8 @@ Public Class DesktopCoordSysConverter
                     Exit Sub
                 End If
             Catch ex As Exception
-
+                ' Settings that fail to load leave no transformer, so every conversion returns False.
+                Me.myTrimbleConverter = Nothing
             End Try
         End If
     End Sub

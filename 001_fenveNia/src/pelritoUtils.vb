@@ -134,14 +134,19 @@ Public Module pelritoUtils
     End Function
 
     ''' <summary>
-    ''' The picture is copied out of a memory stream, so the file is not held open.
+    ''' The picture is copied out of a memory stream, so the file is not held open. Nothing when
+    ''' the file can't be read as an image, so a preview never stops the caller.
     ''' </summary>
     Public Function LoadImageFromFileNoLocking(ByVal s As String) As Image
-        Using pStream As New IO.MemoryStream(IO.File.ReadAllBytes(s))
-            Using pImage As Image = Image.FromStream(pStream)
-                Return New Bitmap(pImage)
+        Try
+            Using pStream As New IO.MemoryStream(IO.File.ReadAllBytes(s))
+                Using pImage As Image = Image.FromStream(pStream)
+                    Return New Bitmap(pImage)
+                End Using
             End Using
-        End Using
+        Catch
+            Return Nothing
+        End Try
     End Function
 
     Public Function StandardDate(ByVal dDate As Date, ByVal bWithTime As Boolean) As String

@@ -53,7 +53,13 @@ Public Class Form1
         IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(sTarget))
 
         DeleteFile(sTarget)
-        Dim myBitmap1 As New Bitmap(IO.Path.GetFullPath(sSource))
+        Dim myBitmap1 As Bitmap
+        ' An image that can't be read gives False, so the caller keeps the source.
+        Try
+            myBitmap1 = New Bitmap(IO.Path.GetFullPath(sSource))
+        Catch
+            Return False
+        End Try
         ' CInt rounds halves to even, so a width of 1001 at ratio 0.5 gives 500 while 1003 gives
         ' 502.
         Dim newBitmap As New Bitmap(CType(myBitmap1, Image), New Size(CInt(myBitmap1.Width * dRatio), CInt(myBitmap1.Height * dRatio)))
@@ -435,8 +441,11 @@ Public Class Form1
                     If iSize > 1000000 Then
                         Dim sTmpFile As String = IO.Path.ChangeExtension(sFile, ".TMP")
                         RenameFile(sFile, sTmpFile)
-                        ResampleJPG(sTmpFile, sFile, 0.5)
-                        DeleteFile(sTmpFile)
+                        If ResampleJPG(sTmpFile, sFile, 0.5) Then
+                            DeleteFile(sTmpFile)
+                        Else
+                            RenameFile(sTmpFile, sFile)
+                        End If
                     End If
                     Me.picPreview.Image = LoadImageFromFileNoLocking(sFile)
                 End If
@@ -718,7 +727,8 @@ Public Class Form1
         If bProceed Then
             DeleteFile(sPotreeIndexHTML)
             StartNewApp(sBat, "", True, True, False)
-            If Not _bIsDebugging Then DeleteFile(sLAS)
+            ' The page is there only when the converter made it, so a failed cloud is kept.
+            If Not _bIsDebugging And IO.File.Exists(sPotreeIndexHTML) Then DeleteFile(sLAS)
         End If
         Return True
     End Function

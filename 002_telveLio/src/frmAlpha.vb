@@ -63,9 +63,9 @@ Public Class frmAlpha
 
             sFName = IO.Path.GetFileName(sFile)
             sDirName = IO.Path.GetDirectoryName(sFile)
-            ' This assumes sFile lies under the folder in txtFolder. A shorter path throws, and
-            ' the exception is logged below.
-            sRelativeDir = sFile.Substring(txtFolder.Text.Length + 1)
+            ' Only a file under the folder in txtFolder has a path relative to it; a zip from the
+            ' local Potree folder has none.
+            If sFile.StartsWith(txtFolder.Text) Then sRelativeDir = sFile.Substring(txtFolder.Text.Length + 1)
 
             bContents = IO.File.ReadAllBytes(sFile)
             sBase64 = sRelativeDir
@@ -264,6 +264,8 @@ Public Class frmAlpha
         Dim asFiles() As String
         Dim sRunPart As String
 
+        ' A survey without laser scans has no Lasers folder, and so no match.
+        If IO.Directory.Exists(sLASFolder) = False Then Return ""
         asFiles = IO.Directory.GetFiles(sLASFolder, "*.LAS")
         ' Run 12 becomes "_0012", so the file name must carry a four-digit, zero-padded run.
         sRunPart = "_" & iLASRunNo.ToString("0000")
@@ -294,28 +296,32 @@ Public Class frmAlpha
         ' path truncates the file.
         asLines = IO.File.ReadAllLines(sJFL)
         oW = New IO.StreamWriter(sJFL)
-        For Each sLn In asLines
-            If ExtractJSONfield("_CLASS", sLn) = "MX" Then
-                sFOID = ExtractJSONfield("_FOID", sLn)
-                sPanoBatch = ExtractJSONfield("PanoBatch", sLn)
-                ' Times are seconds after 1980-01-06 00:00, less 17 seconds, and only the day is
-                ' kept. For example, _FOID 86417 gives 1980-01-07 00:00:00, so the date is
-                ' "19800107". A time within 17 seconds after midnight falls on the previous day.
-                dT = dT1980.AddSeconds(ToDouble(sFOID) - 17)
-                sLASDate = dT.ToString("yyyyMMdd")
-                ' This takes the field after the last underscore as the run number. For example,
-                ' "Run_A_0012" has two underscores, so it reads field 2 and gets 12.
-                iRun = getCSVFieldI(getCharCount(sPanoBatch, "_"), sPanoBatch, "_")
-                sLASFName = FindBestLASMatch(IO.Path.GetDirectoryName(IO.Path.GetDirectoryName(sJFL)) & "\Lasers", sLASDate, iRun)
-                If sLASFName <> "" Then
+        ' Closed also when a line fails, so the file is not left open.
+        Try
+            For Each sLn In asLines
+                If ExtractJSONfield("_CLASS", sLn) = "MX" Then
+                    sFOID = ExtractJSONfield("_FOID", sLn)
+                    sPanoBatch = ExtractJSONfield("PanoBatch", sLn)
+                    ' Times are seconds after 1980-01-06 00:00, less 17 seconds, and only the day is
+                    ' kept. For example, _FOID 86417 gives 1980-01-07 00:00:00, so the date is
+                    ' "19800107". A time within 17 seconds after midnight falls on the previous day.
+                    dT = dT1980.AddSeconds(ToDouble(sFOID) - 17)
+                    sLASDate = dT.ToString("yyyyMMdd")
+                    ' This takes the field after the last underscore as the run number. For example,
+                    ' "Run_A_0012" has two underscores, so it reads field 2 and gets 12.
+                    iRun = getCSVFieldI(getCharCount(sPanoBatch, "_"), sPanoBatch, "_")
+                    sLASFName = FindBestLASMatch(IO.Path.GetDirectoryName(IO.Path.GetDirectoryName(sJFL)) & "\Lasers", sLASDate, iRun)
+                    If sLASFName <> "" Then
 
-                    sLn = ReplaceJSONfield("CloudID", sLASFName, sLn)
+                        sLn = ReplaceJSONfield("CloudID", sLASFName, sLn)
 
+                    End If
                 End If
-            End If
-            oW.WriteLine(sLn)
-        Next
-        oW.Close()
+                oW.WriteLine(sLn)
+            Next
+        Finally
+            oW.Close()
+        End Try
 
     End Sub
     Private Function ConvertTXTtoJFLAndUpload(ByVal sFile As String, ByVal sCompany As String) As Boolean
@@ -368,7 +374,13 @@ Public Class frmAlpha
         End If
         IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(sTarget))
         pelritoUtils.DeleteFile(sTarget)
-        Dim bm = New Bitmap(IO.Path.GetFullPath(sSource))
+        Dim bm As Bitmap
+        ' An image that can't be read gives False, so the caller keeps the source.
+        Try
+            bm = New Bitmap(IO.Path.GetFullPath(sSource))
+        Catch
+            Return False
+        End Try
 
         ' CInt rounds half to even, so a width of 4001 at 0.5 gives 2000.
         Dim smallBitmap = New Bitmap(bm, New Size(CInt(bm.Width * dRatio), CInt(bm.Height * dRatio)))
@@ -412,8 +424,11 @@ Public Class frmAlpha
             ' The source is renamed first because the resampled image is written to the original
             ' path.
             RenameFile(sJPG, sTmp)
-            ResampleJPG(sTmp, sJPG, 0.5)
-            DeleteFile(sTmp)
+            If ResampleJPG(sTmp, sJPG, 0.5) = True Then
+                DeleteFile(sTmp)
+            Else
+                RenameFile(sTmp, sJPG)
+            End If
         End If
         If DeepUploadToKstore(sJPG, sCompany & "-mx", sFolder) = True Then
             ArchiveFile(sJPG)

@@ -15,40 +15,44 @@ Public Class frmUtils
 
         Dim oWriter As New StreamWriter(sNewJFL)
 
-        Dim j = 0
-        For Each JFL As String In aLines
-            Dim dPt As Point3D = Nothing
-            Dim isOK As Boolean = False
-            Dim sGeom = ExtractJSONfield("_GEOM", JFL)
-            If sGeom.StartsWith("POINT") Then
-                dPt = New Point3D(sGeom)
+        ' Closed also when a line fails, so the file is not left open.
+        Try
+            Dim j = 0
+            For Each JFL As String In aLines
+                Dim dPt As Point3D = Nothing
+                Dim isOK As Boolean = False
+                Dim sGeom = ExtractJSONfield("_GEOM", JFL)
+                If sGeom.StartsWith("POINT") Then
+                    dPt = New Point3D(sGeom)
 
-                ' Compared only against kept lines, so a dropped point never causes a later one to
-                ' be dropped.
-                For Each okLine As String In lLinesIsOK
-                    Dim sGeom2 = ExtractJSONfield("_GEOM", okLine)
-                    If sGeom2.StartsWith("POINT") Then
-                        Dim dPtJ = New Point3D(sGeom2)
-                        ' Only X and Y are compared, so points differing only in height count as
-                        ' duplicates; a distance exactly equal to dTol is kept.
-                        If GetDist(dPt.X, dPt.Y, dPtJ.X, dPtJ.Y) < dTol Then
-                            nRemoved += 1
+                    ' Compared only against kept lines, so a dropped point never causes a later one to
+                    ' be dropped.
+                    For Each okLine As String In lLinesIsOK
+                        Dim sGeom2 = ExtractJSONfield("_GEOM", okLine)
+                        If sGeom2.StartsWith("POINT") Then
+                            Dim dPtJ = New Point3D(sGeom2)
+                            ' Only X and Y are compared, so points differing only in height count as
+                            ' duplicates; a distance exactly equal to dTol is kept.
+                            If GetDist(dPt.X, dPt.Y, dPtJ.X, dPtJ.Y) < dTol Then
+                                nRemoved += 1
 
-                            ' True here means the line is dropped, not kept.
-                            isOK = True
-                            Exit For
+                                ' True here means the line is dropped, not kept.
+                                isOK = True
+                                Exit For
+                            End If
                         End If
-                    End If
-                Next
-            End If
-            If Not isOK Then
-                oWriter.WriteLine(JFL)
-                lLinesIsOK.Add(JFL)
-            End If
+                    Next
+                End If
+                If Not isOK Then
+                    oWriter.WriteLine(JFL)
+                    lLinesIsOK.Add(JFL)
+                End If
 
-            j += 1
-        Next
-        oWriter.Close()
+                j += 1
+            Next
+        Finally
+            oWriter.Close()
+        End Try
         Return nRemoved
     End Function
 
