@@ -59,10 +59,7 @@ Public Class AlphaTests
             Assert.True(Archived(env, env.Local("Job\panorama\Run01\Run01-MX.JFL")), "jfl")
             ' No Lasers folder, and the portal behind a proxy that asks for its user's password.
             Dim sRef2 As String = env.MakeFile("Job2\panorama\Run02\reference.csv", "File,Time,Easting,Northing,Height,PanoBatch" & vbLf & "0001.JPG,1216210000.5,1005,2003,45.3,Run_A_0012")
-            Dim pPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-            pPort.Start()
-            Dim sProxy As String = "http://127.0.0.1:" & CType(pPort.LocalEndpoint, Net.IPEndPoint).Port & "/"
-            pPort.Stop()
+            Dim sProxy As String = "http://127.0.0.1:" & TestEnv.FreePort() & "/"
             Dim pProxy As New Net.HttpListener
             pProxy.Prefixes.Add(sProxy.Replace("127.0.0.1", "+"))
             pProxy.Start()

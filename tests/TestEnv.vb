@@ -40,10 +40,7 @@ Public Class TestEnv
 
     Private Shared Function StartStub() As String
         If pStub IsNot Nothing Then Return sStubURL
-        Dim pPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        pPort.Start()
-        Dim iPort As Integer = CType(pPort.LocalEndpoint, Net.IPEndPoint).Port
-        pPort.Stop()
+        Dim iPort As Integer = FreePort()
         sStore = IO.Path.Combine(IO.Path.GetTempPath, "kstore" & iPort)
         Dim pInfo As New ProcessStartInfo("mono", """" & getAppPath() & "/KStoreStub.exe"" " & iPort & " """ & sStore & """")
         pInfo.UseShellExecute = False
@@ -54,6 +51,13 @@ Public Class TestEnv
         Task.Run(Sub() pStub.StandardOutput.ReadToEnd())
         sStubURL = "http://127.0.0.1:" & iPort
         Return sStubURL
+    End Function
+
+    Public Shared Function FreePort() As Integer
+        Dim pPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        pPort.Start()
+        FreePort = CType(pPort.LocalEndpoint, Net.IPEndPoint).Port
+        pPort.Stop()
     End Function
 
     Public Shared Sub StopStub()
