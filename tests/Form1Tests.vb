@@ -116,7 +116,7 @@ Public Class Form1Tests
             SetConfigSetting("mxavisync", "1")
             Dim pForm As Form1 = OpenAdvanced(env)
             Assert.Equal("1 videos", TestEnv.Ctl(Of Label)(pForm, "lblSideVideoCount").Text)
-            TestEnv.Click(pForm, "LinkLabel1_LinkClicked")
+            TestEnv.Click(pForm, "lnkStartVideoConversion_LinkClicked")
             Assert.Equal(10, IO.Directory.GetFiles(env.Local(env.sCompany & "\SideImages\cam1"), "*.jpg").Length)
             Assert.True(IO.File.Exists(IO.Path.ChangeExtension(sAVI, ".bakavi")))
             Assert.False(IO.File.Exists(sAVI))

@@ -62,7 +62,7 @@ Public Class Form1
         End Try
         ' CInt rounds halves to even, so a width of 1001 at ratio 0.5 gives 500 while 1003 gives
         ' 502.
-        Dim newBitmap As New Bitmap(CType(myBitmap1, Image), New Size(CInt(myBitmap1.Width * dRatio), CInt(myBitmap1.Height * dRatio)))
+        Dim newBitmap As New Bitmap(myBitmap1, New Size(CInt(myBitmap1.Width * dRatio), CInt(myBitmap1.Height * dRatio)))
 
         Dim myEncoder As Imaging.ImageCodecInfo = GetEncoder(ImageFormat.Jpeg)
         Dim myEncoderParameters As Imaging.EncoderParameters = New EncoderParameters(1)
@@ -140,7 +140,6 @@ Public Class Form1
 
             Dim sURL As String = ServerURL("https://kstore.example/admin/asset/UploadImage/")
             Dim sFileName As String = IO.Path.GetFileName(sFile)
-            Dim sFileRel As String = IO.Path.GetDirectoryName(sFile)
 
 
             ' The key is the path relative to the Parent Folder box, so the file must sit under
@@ -183,7 +182,6 @@ Public Class Form1
     Private Function UploadToKPortal(sFile As String, sCompany As String, sPortalFolder As String) As Boolean
         Dim sURL As String = ServerURL("https://kportal.example/development-mvclocation/tracker/UploadImage/")
         Dim sFileName As String = IO.Path.GetFileName(sFile)
-        Dim sFileRel As String = IO.Path.GetFileName(IO.Path.GetDirectoryName(sFile))
 
         Dim byteTile = IO.File.ReadAllBytes(sFile)
         Dim key = sFileName
@@ -243,12 +241,12 @@ Public Class Form1
         Dim sFolder As String = IO.Path.GetDirectoryName(sCSV)
         Dim sJFL As String = IO.Path.ChangeExtension(sCSV, ".JFL")
         If IO.Path.GetFileName(sCSV).ToLower.Contains("panorama") Or IO.Path.GetFileName(sCSV).ToLower.StartsWith("import_locations") Then
-            Dim sOQ As String = sCSV
+            Dim sOldCSV As String = sCSV
             ' Panorama and import_locations CSVs are renamed after their folder. For example,
             ' "...\Run01\panorama.csv" becomes "...\Run01\Run01.CSV" with "Run01.JFL" beside it.
             ' Because sCSV is ByRef, the caller sees the new path.
             sCSV = sFolder & "\" & IO.Path.GetFileName(sFolder) & ".CSV"
-            RenameFile(sOQ, sCSV)
+            RenameFile(sOldCSV, sCSV)
             sJFL = sFolder & "\" & IO.Path.GetFileName(sFolder) & ".JFL"
         End If
         Dim pConverter As New JFLtoASCII
@@ -307,7 +305,7 @@ Public Class Form1
         ' Road extents are padded by this much on each side before the exact test. An X range of
         ' 100..200 accepts points from 90 to 210, in the geometry's own units.
         Dim dRoadDist As Double = 10.0
-        ' Only roads whose absolute chainage is below 100 can match. A tie keeps the earlier road
+        ' Only roads whose absolute offset is below 100 can match. A tie keeps the earlier road
         ' because the test is strict.
         Dim dBestRoadDist As Double = 100.0
 
@@ -322,14 +320,14 @@ Public Class Form1
             pSourceExt.pUR.X += dRoadDist
             pSourceExt.pUR.Y += dRoadDist
             If is_between(MxPT, pSourceExt.pLL, pSourceExt.pUR) Then
-                Dim dBestOffset As Double = -9999.0
-                Dim dRoadChainage As Double = 9999.0
-                If CalcChainageDownLine(pSourcePTS, MxPT, dBestOffset, dRoadChainage) Then
-                    ' The offset must lie between 0 and the road's total length; otherwise the
+                Dim dRoadChainage As Double = -9999.0
+                Dim dRoadOffset As Double = 9999.0
+                If CalcChainageDownLine(pSourcePTS, MxPT, dRoadChainage, dRoadOffset) Then
+                    ' The chainage must lie between 0 and the road's total length; otherwise the
                     ' road is passed over.
-                    If dBestOffset >= 0 And dBestOffset <= CalcTotalLength(pSourcePTS, False) Then
-                        If Math.Abs(dRoadChainage) < dBestRoadDist Then
-                            dBestRoadDist = Math.Abs(dRoadChainage)
+                    If dRoadChainage >= 0 And dRoadChainage <= CalcTotalLength(pSourcePTS, False) Then
+                        If Math.Abs(dRoadOffset) < dBestRoadDist Then
+                            dBestRoadDist = Math.Abs(dRoadOffset)
                             sBestRoadMatch = sRoad
                         End If
                     End If
@@ -344,12 +342,11 @@ Public Class Form1
         'find closest source road and read rd name
         If Not IO.File.Exists(sPanoFullJFL) Then Return -1
         If Not IO.File.Exists(sSourceFullJFL) Then Return -1
-        Dim sTmp As String = sPanoFullJFL
         Dim jflArr() As String = IO.File.ReadAllLines(sPanoFullJFL)
         Dim jflArrSrc() As String = IO.File.ReadAllLines(sSourceFullJFL)
         ' All lines are read into memory before the writer opens the same path and truncates it.
         ' Lines without _GEOM or without a road match are written back unchanged.
-        Dim pSw As New System.IO.StreamWriter(sTmp)
+        Dim pSw As New System.IO.StreamWriter(sPanoFullJFL)
         For Each sLine As String In jflArr
             Dim sMXGEOM As String = ExtractJSONfield("_GEOM", sLine)
             If sMXGEOM <> "" Then
@@ -378,9 +375,8 @@ Public Class Form1
         If Not IO.File.Exists(sPanoFullJFL) Then Return -1
         ' The file name becomes the cloud ID, so "Run01.JFL" gives "Run01".
         Dim sCloudID As String = IO.Path.GetFileNameWithoutExtension(sPanoFullJFL)
-        Dim sTmp As String = sPanoFullJFL
         Dim jflArr() As String = IO.File.ReadAllLines(sPanoFullJFL)
-        Dim pSw As New System.IO.StreamWriter(sTmp)
+        Dim pSw As New System.IO.StreamWriter(sPanoFullJFL)
         For Each sLine As String In jflArr
             Dim sMXGEOM As String = ExtractJSONfield("_GEOM", sLine)
             If sMXGEOM <> "" Then
@@ -393,7 +389,7 @@ Public Class Form1
     End Function
 
 
-    Private Function IntergrateNetworkRoadNames(sPanoJFL As String, sFolder As String) As Boolean
+    Private Function IntegrateNetworkRoadNames(sPanoJFL As String, sFolder As String) As Boolean
         ' The road network is looked up in the folder passed in; without it every line gets the
         ' file-name cloud ID instead.
         Dim sNetwork As String = sFolder & "\network.JFL"
@@ -426,7 +422,7 @@ Public Class Form1
             ' to the upload below.
             If IO.Path.GetExtension(sFile).ToUpper = ".CSV" And Not sFile.ToLower.Contains("trajectory") Then
                 sPanoJFL = ConvertMXToJFL(sFile, sCompany)
-                IntergrateNetworkRoadNames(sPanoJFL, sFolder)
+                IntegrateNetworkRoadNames(sPanoJFL, sFolder)
             Else
                 If IO.Path.GetExtension(sFile).ToUpper = ".JPG" Then
                     Dim iSize As Long = GetFileLength(sFile)
@@ -480,12 +476,10 @@ Public Class Form1
     ''' sRoot is only checked for existence; upload keys are built from the Parent Folder box.
     ''' </summary>
     Private Sub ProcessSimpleFileList(sRoot As String, sFiles As List(Of String))
-        Dim iFolderCount As Integer = 0
         If Not IO.Directory.Exists(sRoot) Then Return
         progressFileList.Maximum = sFiles.Count
         progressFileList.Value = 0
         For Each sFile As String In sFiles
-            Dim sPanoJFL As String = ""
             progressFileList.Value += 1
             lblProcessingFile.Text = sFile
             If DeepUploadToKstore(sFile) Then
@@ -501,7 +495,6 @@ Public Class Form1
     End Sub
 
     Private Sub TransferPotreeZipFiles(sCompany As String, sFolder As String)
-        Dim iFolderCount As Integer = 0
         If Not IO.Directory.Exists(sFolder) Then Return
         Dim asZips() As String = IO.Directory.GetFiles(sFolder, "*.ZIP")
         progressFileList.Maximum = asZips.Length
@@ -521,7 +514,6 @@ Public Class Form1
     End Sub
 
     Private Sub ProcessLASFolder(sCompany As String, sFolder As String, bAsColor As Boolean, bAsElev As Boolean)
-        Dim iFolderCount As Integer = 0
         If Not IO.Directory.Exists(sFolder) Then Return
         ' "*.la?" picks up both .las and .laz.
         Dim asLASs() As String = IO.Directory.GetFiles(sFolder, "*.la?")
@@ -538,7 +530,6 @@ Public Class Form1
     End Sub
 
     Private Sub ProcessPotreeFolder(sCompany As String, sFolder As String)
-        Dim iFolderCount As Integer = 0
         If Not IO.Directory.Exists(sFolder) Then Return
         Dim asPotrees() As String = IO.Directory.GetDirectories(sFolder)
         progressFileList.Maximum = asPotrees.Length
@@ -733,43 +724,43 @@ Public Class Form1
         Return True
     End Function
 
-    Private Function RefreshJPGCount()
+    Private Sub RefreshJPGCount()
         Dim iFolderCount As Integer = 0
         Dim sFolder As String = txtFolder.Text & "\" & txtCompany.Text & "\Imagery"
         Dim pFiles As List(Of String) = GetSubFolderFileList(sFolder, "*.JPG", "*.CSV", iFolderCount)
         lblFolderCount.Text = CStr(iFolderCount) + " folders"
         lblCount.Text = CStr(pFiles.Count) + " images"
         If pFiles.Count > 0 Then _iNextOp = 1
-    End Function
+    End Sub
 
-    Private Function RefreshLASCount()
+    Private Sub RefreshLASCount()
         Dim sFolder As String = txtFolder.Text & "\" & txtCompany.Text & "\LAS PointClouds"
         Dim iFiles As Integer = GetFileCount(sFolder, "*.la?")
         lblLAScount.Text = CStr(iFiles) + " raw clouds"
         If iFiles > 0 And _iNextOp = 0 Then _iNextOp = 2
-    End Function
+    End Sub
 
-    Private Function RefreshPotreeZipCount()
+    Private Sub RefreshPotreeZipCount()
         Dim sFolder As String = txtFolder.Text & "\" & txtCompany.Text & "\Potree"
         Dim iFiles As Integer = GetFileCount(sFolder, "*.zip")
         lblPotreeZips.Text = CStr(iFiles) + " processed clouds"
         If iFiles > 0 And _iNextOp = 0 Then _iNextOp = 3
-    End Function
-    Private Function RefreshSideVideoCount()
+    End Sub
+    Private Sub RefreshSideVideoCount()
         Dim sFolder As String = txtFolder.Text & "\" & txtCompany.Text & "\SideVideos"
         Dim iFiles As Integer = GetFileCount(sFolder, "*.avi")
         lblSideVideoCount.Text = CStr(iFiles) + " videos"
         If iFiles > 0 And _iNextOp = 0 Then _iNextOp = 4
-    End Function
-    Private Function RefreshSideImagesCount()
+    End Sub
+    Private Sub RefreshSideImagesCount()
         Dim iFolderCount As Integer = 0
         Dim sFolder As String = txtFolder.Text & "\" & txtCompany.Text & "\SideImages"
         Dim pFiles As List(Of String) = GetSubFolderFileList(sFolder, "*.JPG", "*.CSV", iFolderCount)
         lblSideImageCount.Text = CStr(pFiles.Count) + " images"
         If pFiles.Count > 0 Then _iNextOp = 1
-    End Function
+    End Sub
 
-    Private Function RefreshSimpleCount()
+    Private Sub RefreshSimpleCount()
         Dim iFolderCount As Integer = 0
         Dim sBaseFolder As String = txtFolder.Text & "\" & txtCompany.Text
         Dim pFiles As New List(Of String)
@@ -777,15 +768,15 @@ Public Class Form1
         lblSimpleFolderCount.Text = CStr(iFolderCount) + " folders"
         lblSimpleFileCount.Text = CStr(pFiles.Count) + " files"
         If pFiles.Count > 0 Then _iNextOp = 10
-    End Function
-    Private Function RefreshWMSFileCount()
+    End Sub
+    Private Sub RefreshWMSFileCount()
         Dim iFolderCount As Integer = 0
         Dim sBaseFolder As String = txtFolder.Text & "\" & txtCompany.Text & "\AerialWMS"
         Dim pFiles As New List(Of String)
         GetAllFolderFileList(sBaseFolder, "*.*", iFolderCount, pFiles)
         lblWMSFileCount.Text = CStr(pFiles.Count) + " files"
         If pFiles.Count > 0 Then _iNextOp = 10
-    End Function
+    End Sub
 
     Private Sub RefreshAllCounts()
         If _bAdvanced Then
@@ -921,7 +912,7 @@ Public Class Form1
         UpdateAdvancedUI(_bAdvanced)
     End Sub
 
-    Private Sub Panel1_Paint(sender As Object, e As PaintEventArgs) Handles PanelAdvanced.Paint
+    Private Sub PanelAdvanced_Paint(sender As Object, e As PaintEventArgs) Handles PanelAdvanced.Paint
 
     End Sub
 
@@ -959,7 +950,6 @@ Public Class Form1
     End Sub
 
     Private Sub ProcessVideoFolder(sCompany As String, sVideoFolder As String)
-        Dim iFolderCount As Integer = 0
         If Not IO.Directory.Exists(sVideoFolder) Then Return
         Dim asVideos() As String = IO.Directory.GetFiles(sVideoFolder, "*.avi")
         progressFileList.Maximum = asVideos.Length
@@ -973,7 +963,7 @@ Public Class Form1
         Next
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkStartVideoConversion.LinkClicked
+    Private Sub lnkStartVideoConversion_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkStartVideoConversion.LinkClicked
         EnableUI(False)
         lblFunction.Text = "Video conversion..."
         pauseForMilliSecs(100)
