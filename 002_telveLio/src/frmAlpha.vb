@@ -2,7 +2,6 @@ Imports System.Drawing.Imaging
 Imports Ionic.Zip
 Imports fenveNia.pelritoUtils
 Imports fenveNia.JFLtoSHP
-Imports fenveNia.PELRITOPhotoSphere
 
 Public Class frmAlpha
     Private Sub AddLogEntry(ByVal sMsg As String)
@@ -52,23 +51,15 @@ Public Class frmAlpha
     Private Function DeepUploadToKstore(ByVal sFile As String, ByVal sCompany As String, ByVal sPortalSubFolder As String) As Boolean
         Dim sURL As String
         Dim sFName As String
-        Dim sDirName As String
-        Dim sRelativeDir As String
         Dim bContents() As Byte
-        Dim sBase64 As String
         Dim r As Net.Http.HttpResponseMessage
         Dim os As Threading.Tasks.Task(Of String)
         Try
             sURL = ServerURL("https://store.example/admin/asset/UploadImage/")
 
             sFName = IO.Path.GetFileName(sFile)
-            sDirName = IO.Path.GetDirectoryName(sFile)
-            ' Only a file under the folder in txtFolder has a path relative to it; a zip from the
-            ' local Potree folder has none.
-            If sFile.StartsWith(txtFolder.Text) Then sRelativeDir = sFile.Substring(txtFolder.Text.Length + 1)
 
             bContents = IO.File.ReadAllBytes(sFile)
-            sBase64 = sRelativeDir
             Using content = New Net.Http.MultipartFormDataContent()
                 ' Make a collection of your properties and iterate through it instead of
                 ' adding them one-by-one.
@@ -107,7 +98,6 @@ Public Class frmAlpha
     Private Function UploadToKPortal(ByVal sFile As String, ByVal sCompany As String, ByVal sPortalFolder As String) As Boolean
         Dim sURL As String
         Dim sFName As String
-        Dim sFolder As String
         Dim bContents() As Byte
         Dim r As Net.Http.HttpResponseMessage
         Dim os As Threading.Tasks.Task(Of String)
@@ -116,7 +106,6 @@ Public Class frmAlpha
 
 
         sFName = IO.Path.GetFileName(sFile)
-        sFolder = IO.Path.GetFileName(IO.Path.GetDirectoryName(sFile))
         bContents = IO.File.ReadAllBytes(sFile)
         Try
             Using content = New Net.Http.MultipartFormDataContent()
@@ -183,10 +172,9 @@ Public Class frmAlpha
     Private Function ConvertSingleLAS(ByVal sLAS As String, ByVal bAsColor As Boolean, ByVal bAsElev As Boolean) As Boolean
         Dim sBatch As String
         Dim sConvertEXE As String
-        Dim sPotreeFolder As String
-        Dim sPotreeFName As String
+        Dim sFileCore As String
+        Dim sCommand As String
         Dim sTgtFolder As String
-        Dim bOkay As Boolean
         Dim sIdx As String
 
 
@@ -195,21 +183,21 @@ Public Class frmAlpha
         sBatch = IO.Path.GetDirectoryName(sLAS) & "\q.bat"
         sConvertEXE = getAppPath() & "\PotreeConverter\PotreeConverter.exe"
 
-        sPotreeFolder = IO.Path.GetFileNameWithoutExtension(sLAS)
-        sPotreeFolder = sPotreeFolder.Replace("_ts", "")
+        sFileCore = IO.Path.GetFileNameWithoutExtension(sLAS)
+        sFileCore = sFileCore.Replace("_ts", "")
         ' The output goes into a Potree folder beside the LAS file's parent folder. For example,
         ' "D:\Job\Lasers\r1_ts.las" becomes "D:\Job\Potree\r1". Every "_ts" in the name is
         ' removed.
-        sTgtFolder = IO.Path.GetDirectoryName(IO.Path.GetDirectoryName(sLAS)) & "\Potree\" & sPotreeFolder
+        sTgtFolder = IO.Path.GetDirectoryName(IO.Path.GetDirectoryName(sLAS)) & "\Potree\" & sFileCore
         sIdx = sTgtFolder & "\index.html"
 
-        sPotreeFName = """" & sLAS & """" & " -o " & """" & sTgtFolder & """"
+        sCommand = """" & sLAS & """" & " -o " & """" & sTgtFolder & """"
         If bAsColor = True Then
-            sPotreeFName &= " -p index -a RGB --intensity-range 0 65535 --overwrite --material RGB --title K-Cloud --show-skybox --edl-enabled"
+            sCommand &= " -p index -a RGB --intensity-range 0 65535 --overwrite --material RGB --title K-Cloud --show-skybox --edl-enabled"
         ElseIf bAsElev = True Then
-            sPotreeFName &= " -p index -a ELEVATION --intensity-range 0 65535 --overwrite --material ELEVATION --title K-Cloud --show-skybox --edl-enabled"
+            sCommand &= " -p index -a ELEVATION --intensity-range 0 65535 --overwrite --material ELEVATION --title K-Cloud --show-skybox --edl-enabled"
         Else
-            sPotreeFName &= " -p index -a INTENSITY --intensity-range 0 65535 --overwrite --material INTENSITY --title K-Cloud --show-skybox --edl-enabled"
+            sCommand &= " -p index -a INTENSITY --intensity-range 0 65535 --overwrite --material INTENSITY --title K-Cloud --show-skybox --edl-enabled"
         End If
         ' This stops before writing if the old batch can't be removed, so an earlier file's
         ' command is not run again.
@@ -217,16 +205,13 @@ Public Class frmAlpha
             MessageBox.Show("Prob Rewrite BAT")
             Return False
         End If
-        WriteCompleteFile(sBatch, sConvertEXE & " " & sPotreeFName)
+        WriteCompleteFile(sBatch, sConvertEXE & " " & sCommand)
 
         IO.Directory.CreateDirectory(sTgtFolder)
-        bOkay = True
-        If bOkay = True Then
-            DeleteFile(sIdx)
-            StartNewApp(sBatch, "", True, True, False)
-            ' This marker queues ZIPPOTREE. It is written whatever the converter produced.
-            WriteCompleteFile(sTgtFolder & "\convertcomplete.mrk", StandardDate(Date.Now, True))
-        End If
+        DeleteFile(sIdx)
+        StartNewApp(sBatch, "", True, True, False)
+        ' This marker queues ZIPPOTREE. It is written whatever the converter produced.
+        WriteCompleteFile(sTgtFolder & "\convertcomplete.mrk", StandardDate(Date.Now, True))
 
         ' This returns True unless q.bat couldn't be cleared. The caller archives the source LAS
         ' on True.
@@ -235,15 +220,15 @@ Public Class frmAlpha
     Private Sub ConvertSHPAndUpload(ByVal sFile As String, ByVal sCompany As String)
         Dim sJFL As String
         Dim oConv As New JFLtoSHP
-        Dim sASCII As String
+        Dim sTag As String
         Dim sTarget As String
 
-        sASCII = "Extractor~" & sCompany
+        sTag = "Extractor~" & sCompany
         sJFL = IO.Path.GetDirectoryName(sFile) & "\" & GetFolderLevel(2, IO.Path.GetDirectoryName(sFile)) & "-" & IO.Path.GetFileNameWithoutExtension(sFile) & ".JFL"
         ' The old JFL is removed first so the Exists check below reflects only this conversion.
         DeleteFile(sJFL)
 
-        oConv.ConvertSHPtoJFL(sFile, sJFL, sASCII)
+        oConv.ConvertSHPtoJFL(sFile, sJFL, sTag)
 
         If IO.File.Exists(sJFL) = False Then Exit Sub
         sTarget = "\Digitiser\JFLQueue"
@@ -255,7 +240,7 @@ Public Class frmAlpha
             ArchiveFile(IO.Path.ChangeExtension(sFile, ".SHP"))
             ArchiveFile(IO.Path.ChangeExtension(sFile, ".DBF"))
             ArchiveFile(IO.Path.ChangeExtension(sFile, ".SHX"))
-            ArchiveFile(IO.Path.ChangeExtension(sJFL, ".JFL"))
+            ArchiveFile(sJFL)
         End If
 
 
@@ -327,19 +312,19 @@ Public Class frmAlpha
     Private Function ConvertTXTtoJFLAndUpload(ByVal sFile As String, ByVal sCompany As String) As Boolean
         Dim sJFL As String
         Dim oConv As New JFLtoASCII
-        Dim sASCII As String
+        Dim sTag As String
         Dim sTgt As String
         Dim sMX7 As String
 
-        sASCII = "MX~" & sCompany
-        sJFL = IO.Path.GetDirectoryName(sFile) & "\" & GetFolderLevel(1, IO.Path.GetDirectoryName(sFile)) & "-" & "MX.JFL"
+        sTag = "MX~" & sCompany
+        sJFL = IO.Path.GetDirectoryName(sFile) & "\" & GetFolderLevel(1, IO.Path.GetDirectoryName(sFile)) & "-MX.JFL"
         sMX7 = IO.Path.GetDirectoryName(sFile) & "\" & GetFolderLevel(1, IO.Path.GetDirectoryName(sFile)) & ".CSV"
 
         ' The reference file is copied as <folder>.CSV, and that copy is the file converted and
         ' later archived.
         CopyFile(sFile, sMX7)
 
-        oConv.ConvertMX7toJFL(sMX7, sJFL, sASCII, False)
+        oConv.ConvertMX7toJFL(sMX7, sJFL, sTag, False)
         ' This rewrites the JFL in place. CloudID is filled in only where a matching LAS is found
         ' in the Lasers folder next to the JFL's parent folder.
         IntegrateCloudIDs(sJFL)
@@ -410,7 +395,6 @@ Public Class frmAlpha
 
     End Function
     Private Sub MinimiseJPGSAndUpload(ByVal sJPG As String, ByVal sCompany As String)
-        Dim oConv As New JFLtoSHP
         Dim sFolder As String
         Dim sTmp As String
 
@@ -442,7 +426,7 @@ Public Class frmAlpha
         Dim tfiles As New List(Of String)
         Dim sFile As String
         Dim sSubFolder As String
-        Dim bFirst As Boolean
+        Dim bNewZipRequired As Boolean
         Dim zp As Ionic.Zip.ZipFile
         Dim bZipped As Boolean
         Dim iCountTogether As Integer
@@ -451,7 +435,7 @@ Public Class frmAlpha
 
         GetAllSubFiles(sSourceFolder, tfiles)
         IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(sTargetZipFile))
-        bFirst = True
+        bNewZipRequired = True
         zp = Nothing
         bZipped = False
         iCountTogether = 0
@@ -459,13 +443,13 @@ Public Class frmAlpha
 
 
         For Each sFile In tfiles
-            bFirst = False
+            bNewZipRequired = False
             ' A new part starts once the current one holds more than 200 files, so each part holds
             ' up to 201 files. Parts are named like "name~000.ZIP", "name~001.ZIP", and so on.
             If bZipped = False Or iCountTogether > 200 Then
-                bFirst = True
+                bNewZipRequired = True
             End If
-            If bFirst Then
+            If bNewZipRequired Then
                 If bZipped = True Then
                     zp.Save()
                     bZipped = False
@@ -538,16 +522,16 @@ Public Class frmAlpha
     ''' it to skip that file.
     ''' </summary>
     Private Function DropProcessingFile(ByVal sFile As String, ByVal sFunc As String) As Boolean
-        Dim sCorF As String
+        Dim sMarker As String
 
-        sCorF = IO.Path.ChangeExtension(sFile, ".inprogress")
+        sMarker = IO.Path.ChangeExtension(sFile, ".inprogress")
         Select Case sFunc
             Case "CREATE"
-                WriteCompleteFile(sCorF, StandardDate(Date.Now, True))
+                WriteCompleteFile(sMarker, StandardDate(Date.Now, True))
             Case "DELETE"
-                DeleteFile(sCorF)
+                DeleteFile(sMarker)
             Case "TEST"
-                If IO.File.Exists(sCorF) = False Then Return False
+                If IO.File.Exists(sMarker) = False Then Return False
         End Select
         Return True
     End Function
@@ -698,15 +682,15 @@ Public Class frmAlpha
     End Sub
 
     Private Sub TimerAutoMate_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerAutoMate.Tick
-        Dim slTask As String
+        Dim sTask As String
         ' The timer is stopped during the work so a long task cannot overlap the next tick. It
         ' restarts only if Automate is still checked.
         TimerAutoMate.Enabled = False
         lblFunction.Text = "Checking.."
         lblProcessingFile.Text = ""
 
-        slTask = GetNextTask()
-        ProcessNextTask(slTask)
+        sTask = GetNextTask()
+        ProcessNextTask(sTask)
         pauseForSecs(1)
 
         If chkAuto.Checked = True Then
