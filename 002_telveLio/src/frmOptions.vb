@@ -98,7 +98,7 @@ Public Class frmOptions
     Private Async Sub ConnectionTest()
         Dim url As String = ServerURL("https://portal.example/admin/hello.html")
         Try
-            Using holidayform As New MultipartFormDataContent
+            Using content As New MultipartFormDataContent
                 Dim client As New HttpClient()
                 'USE PROXY ONCE ON FOR CONNECTION TEST
                 'https://stackoverflow.com/questions/21112352/httpclient-with-basic-authentication
@@ -133,7 +133,6 @@ Public Class frmOptions
                 'run one hello request
                 Dim request = New HttpRequestMessage(HttpMethod.Get, url)
                 Dim response = Await client.SendAsync(request)
-                Dim responseContent = response.Content
                 Dim pageContent = response.Content.ReadAsStringAsync().Result
 
 

@@ -17,10 +17,9 @@ Public Class frmUtils
 
         ' Closed also when a line fails, so the file is not left open.
         Try
-            Dim j = 0
             For Each JFL As String In aLines
                 Dim dPt As Point3D = Nothing
-                Dim isOK As Boolean = False
+                Dim bDuplicate As Boolean = False
                 Dim sGeom = ExtractJSONfield("_GEOM", JFL)
                 If sGeom.StartsWith("POINT") Then
                     dPt = New Point3D(sGeom)
@@ -35,20 +34,16 @@ Public Class frmUtils
                             ' duplicates; a distance exactly equal to dTol is kept.
                             If GetDist(dPt.X, dPt.Y, dPtJ.X, dPtJ.Y) < dTol Then
                                 nRemoved += 1
-
-                                ' True here means the line is dropped, not kept.
-                                isOK = True
+                                bDuplicate = True
                                 Exit For
                             End If
                         End If
                     Next
                 End If
-                If Not isOK Then
+                If Not bDuplicate Then
                     oWriter.WriteLine(JFL)
                     lLinesIsOK.Add(JFL)
                 End If
-
-                j += 1
             Next
         Finally
             oWriter.Close()
