@@ -6,9 +6,9 @@
 set -e
 sStubs=$(cd "$(dirname "$0")" && pwd)
 sRoot=$(dirname "$sStubs")
-sApp="$sRoot/002_telveLio/src/bin/Debug/net48"
+sApp="$sRoot/telveLio/src/bin/Debug/net48"
 sStore="$sStubs/KStoreStub/bin/Debug/net48/KStoreStub.exe"
-[ -f "$sApp/telveLio.exe" ] || dotnet build "$sRoot/002_telveLio/src" -v q
+[ -f "$sApp/telveLio.exe" ] || dotnet build "$sRoot/telveLio/src" -v q
 [ -f "$sStore" ] || dotnet build "$sStubs/KStoreStub" -v q
 cp -r "$sStubs/PotreeConverter" "$sStubs/ffmpeg" "$sApp/"
 export ComSpec="$sStubs/cmd" MONO_IOMAP=all
